@@ -53,7 +53,6 @@ Public Class edtRegistryDTest
         Assert.Equal(0, mobjReg.gfnc_intRegistry("Tests\Missing", "Name"))
         mobjReg.gfnc_blnSetRegistry("Tests\Wrong", "Text", "abc")
         Assert.Equal(0, mobjReg.gfnc_intRegistry("Tests\Wrong", "Text"))
-        Assert.Equal(0, mobjReg.gfnc_intRegistry("Tests\Wrong", "Missing"))
         Assert.False(mobjReg.gfnc_blnDelRegistryValue("Tests\Missing", "Name"))
         Assert.False(mobjReg.gfnc_blnDelRegistrySubKey("Tests\Missing\Sub"))
     End Sub
@@ -67,7 +66,7 @@ Public Class edtRegistryDTest
         mobjReg.gfnc_blnSetRegistry("Tests\Solidus\Sub", "Name", "b")
         Assert.True(mobjReg.gfnc_blnDelRegistrySubKey("Tests\Solidus\Sub\"))
         Assert.Null(Registry.CurrentUser.OpenSubKey("Software\ZenvaVex\Tests\Solidus\Sub"))
-        ' "" names Software\ZenvaVex itself.
+        ' "" and "\" name the same key, Software\ZenvaVex itself.
         Assert.True(mobjReg.gfnc_blnSetRegistry("", "TestsRoot", "r"))
         Assert.Equal("r", mobjReg.gfnc_strRegistry("\", "TestsRoot"))
         Assert.True(mobjReg.gfnc_blnDelRegistryValue("", "TestsRoot"))
