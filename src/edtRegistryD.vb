@@ -186,13 +186,13 @@ Public Class edtRegistryD
             objRegKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey(strParent, True)
             Try
                 objRegKey.DeleteSubKeyTree(strSub)
+                blnRet = True
             Catch ex As Exception
                 If blnShowError Then
                     MsgBox(ex.ToString.Trim, MsgBoxStyle.Critical, mcst_strProgramName)
                 End If
             End Try
             objRegKey.Close()
-            blnRet = True
 
         Catch ex As Exception
             If blnShowError Then
