@@ -16,12 +16,12 @@ Public Class edtRegistryD
         Dim blnRet As Boolean = False
         Try
             'パス設定(レジストリ)
-            Dim objhklm As Microsoft.Win32.RegistryKey
-            objhklm = Microsoft.Win32.Registry.CurrentUser
+            Dim objhkcu As Microsoft.Win32.RegistryKey
+            objhkcu = Microsoft.Win32.Registry.CurrentUser
             Dim objRegKey As Microsoft.Win32.RegistryKey
             ' CreateSubKey opens the key if it exists and otherwise creates it, including any
             ' missing parent keys.
-            objRegKey = objhklm.CreateSubKey("Software\ZenvaVex\" & mfnc_strAddReverseSolidus(strSubKey, False))
+            objRegKey = objhkcu.CreateSubKey("Software\ZenvaVex\" & mfnc_strAddReverseSolidus(strSubKey, False))
             ' The inner Try lets Close run even when SetValue fails. The outer catch covers
             ' failure to open or create the key.
             Try
@@ -54,10 +54,10 @@ Public Class edtRegistryD
         Dim blnRet As Boolean = False
         Try
             'パス設定(レジストリ)
-            Dim objhklm As Microsoft.Win32.RegistryKey
-            objhklm = Microsoft.Win32.Registry.CurrentUser
+            Dim objhkcu As Microsoft.Win32.RegistryKey
+            objhkcu = Microsoft.Win32.Registry.CurrentUser
             Dim objRegKey As Microsoft.Win32.RegistryKey
-            objRegKey = objhklm.CreateSubKey("Software\ZenvaVex\" & mfnc_strAddReverseSolidus(strSubKey, False))
+            objRegKey = objhkcu.CreateSubKey("Software\ZenvaVex\" & mfnc_strAddReverseSolidus(strSubKey, False))
             Try
                 'パス(レジストリ)＋キー値(レジストリ)を設定する
                 objRegKey.SetValue(strKey, intValue)
