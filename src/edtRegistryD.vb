@@ -116,22 +116,22 @@ Public Class edtRegistryD
 
     ''' <summary>
     ''' Always returns an Integer. If the subkey or the value is missing, or the stored text is not
-    ''' a number, strRet stays Nothing and CInt(Nothing) gives 0, so 0 also means "not found". A
-    ''' stored "42", as text or DWORD, returns 42.
+    ''' a number, intRet stays 0, so 0 also means "not found". A stored "42", as text or DWORD,
+    ''' returns 42.
     ''' </summary>
     Public Function gfnc_intRegistry(ByVal strSubKey As String, _
                                         ByVal strKey As String, _
                                         Optional ByVal blnShowError As Boolean = False) As Integer
         Dim objRegKey As Microsoft.Win32.RegistryKey
-        Dim strRet As String
-        strRet = Nothing
+        Dim intRet As Integer
+        intRet = 0
 
         Try
             objRegKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\ZenvaVex\" & mfnc_strAddReverseSolidus(strSubKey, False), False)
 
             Try
                 If Not objRegKey Is Nothing Then
-                    strRet = CStr(CInt(objRegKey.GetValue(strKey, "")))
+                    intRet = CInt(objRegKey.GetValue(strKey, ""))
                 End If
             Catch ex As Exception
                 If blnShowError Then
@@ -149,7 +149,7 @@ Public Class edtRegistryD
             End If
         End Try
 
-        Return CInt(strRet)
+        Return intRet
     End Function
 
     'レジストリ削除(<レジストリ>Software\ZenvaVex\)
